@@ -1,0 +1,278 @@
+Imports System.Drawing
+Imports System.Drawing.Imaging
+Imports System.Drawing.Drawing2D
+Imports System.IO
+
+Namespace WebComponent
+    Public Class ImageComp
+        Inherits System.Web.UI.Page
+        Public Enum WaterMarkPosition
+            TopLeft = 0
+            TopRight = 1
+            BottomLeft = 2
+            BottmRight = 3
+            Center = 4
+        End Enum
+
+        'Upload the Image
+        Public Function UploadSingleImage(ByVal _PostedFile As System.Web.HttpPostedFile, _
+                                               ByVal ImgDirectory As String, _
+                                                ByVal WithResize As Boolean, _
+                                              ByVal ResizeValue As Integer) As String
+            'check if a bitmap
+            Dim PostedBitMap As Bitmap = BitmapTypeCheck(_PostedFile)
+            'set the directory
+            'the complete directory
+            Dim strDirectory = Server.MapPath("~/")
+            If Not strDirectory.EndsWith("\") Then strDirectory &= "\"
+            Dim _Directory As String = strDirectory & ImgDirectory & "\"
+            'check if the directory exist
+            If Not Directory.Exists(_Directory) Then Directory.CreateDirectory(_Directory)
+            'Set the FileName Automatically by guid
+            Dim _file = Guid.NewGuid()
+            Dim FileName As String = _file.ToString
+
+            'save the Image
+            'save as jpeg
+            Dim ImageEncoder As ImageCodecInfo = GetEncoderInfo(ImageFormat.Jpeg)
+            Dim image_params As EncoderParameter = New System.Drawing.Imaging.EncoderParameter(System.Drawing.Imaging.Encoder.Quality, 100L)
+            Dim encoder_params As New EncoderParameters(1)
+            encoder_params.Param(0) = image_params
+            If WithResize = True Then
+                Dim ResizedBitMap As Bitmap = ChangeSize(PostedBitMap, ResizeValue, False)
+                ResizedBitMap.Save(_Directory & FileName & ".jpg", ImageEncoder, encoder_params)
+            Else
+                PostedBitMap.Save(_Directory & FileName & ".jpg", ImageEncoder, encoder_params)
+            End If
+            Return FileName & ".jpg"
+
+        End Function
+
+
+        Public Function UploadAnyFile(ByVal _PostedFile As System.Web.HttpPostedFile, ByVal DirectorytoUpload As String) As String
+            'the complete directory
+            Dim strDirectory = Server.MapPath("~/")
+            If Not strDirectory.EndsWith("\") Then strDirectory &= "\"
+            Dim _Directory As String = strDirectory & DirectorytoUpload & "\"
+            'check if the directory exist
+            If Not Directory.Exists(_Directory) Then Directory.CreateDirectory(_Directory)
+            'Set the FileName Automatically by guid
+            Dim _file = Guid.NewGuid()
+            Dim FileName As String = _file.ToString
+            Dim ext As String = Path.GetExtension(_PostedFile.FileName)
+            'saved the file
+            _PostedFile.SaveAs(_Directory & FileName & ext)
+            Return FileName & ext
+
+        End Function
+
+        Public Sub DeleteSingleFile(ByVal Directory As String, ByVal FileName As String)
+            'the complete directory
+            Dim strDirectory = Server.MapPath("~/")
+            If Not strDirectory.EndsWith("\") Then strDirectory &= "\"
+            Dim _Directory As String = strDirectory & Directory & "\"
+
+            Dim info As New FileInfo(_Directory & FileName)
+            If info.Exists Then
+                File.Delete(_Directory & FileName)
+            End If
+        End Sub
+        Public Sub AddImageWatermark(ByVal ImageURL As String, ByVal WaterMarkImageURL As String, ByVal SpaceFromEdgePixel As Integer, ByVal PercentageOfWaterMarkImageResize As Integer, ByVal Position As WaterMarkPosition, ByVal WaterMarkImageTransparentBackground As Boolean, ByVal WaterMarkOpasity As Integer)
+            ' Supports wmark persentages
+            'Get Full Directory
+            Dim strDirectory = Server.MapPath("~/")
+            If Not strDirectory.EndsWith("\") Then strDirectory &= "\"
+
+            'Get the Original Picture and The Watermark Picture
+            Dim fs As New FileStream(strDirectory & ImageURL, FileMode.Open)
+            Dim b As Bitmap = Image.FromStream(fs)
+            fs.Close()
+
+            'Height and Widht of picture
+            Dim OrgImgHeight As Integer = b.Height
+            Dim OrgImgWidth As Integer = b.Width
+
+            Dim bwmark As New Bitmap(strDirectory & WaterMarkImageURL)
+            Dim gr As Graphics = Graphics.FromImage(b)
+            Dim WMimgHeight As Integer = bwmark.Height
+            Dim WMimgWidth As Integer = bwmark.Width
+
+            Dim imgAttributes As New ImageAttributes
+
+            Dim ImageEncoder As ImageCodecInfo = ImageCodecInfo.GetImageEncoders()(1)
+            Dim encoder_params As New EncoderParameters(1)
+            encoder_params.Param(0) = New EncoderParameter(Encoder.Quality, 100L)
+
+            'if The WaterMark Background is Transparent
+            If WaterMarkImageTransparentBackground = True Then
+                Dim colorTransparent As Color = bwmark.GetPixel(0, 0)
+                imgAttributes.SetColorKey(colorTransparent, colorTransparent)
+            Else
+                Dim matrix As New ColorMatrix
+                matrix.Matrix33 = WaterMarkOpasity / 100
+                imgAttributes.SetColorMatrix(matrix, ColorMatrixFlag.Default, ColorAdjustType.Bitmap)
+            End If
+
+            gr.InterpolationMode = InterpolationMode.HighQualityBicubic
+            gr.SmoothingMode = SmoothingMode.HighQuality
+            gr.PixelOffsetMode = PixelOffsetMode.HighQuality
+            gr.CompositingQuality = CompositingQuality.HighQuality
+
+            'For Placing Image
+            Dim DrawRectangle As Rectangle
+            If Position = WaterMarkPosition.TopLeft Then
+                DrawRectangle = New Rectangle(SpaceFromEdgePixel, SpaceFromEdgePixel, WMimgWidth * (PercentageOfWaterMarkImageResize / 100), WMimgHeight * (PercentageOfWaterMarkImageResize / 100))
+            ElseIf Position = WaterMarkPosition.TopRight Then
+                DrawRectangle = New Rectangle(OrgImgWidth - SpaceFromEdgePixel - WMimgWidth * (PercentageOfWaterMarkImageResize / 100), SpaceFromEdgePixel, WMimgWidth * (PercentageOfWaterMarkImageResize / 100), WMimgHeight * (PercentageOfWaterMarkImageResize / 100))
+            ElseIf Position = WaterMarkPosition.BottomLeft Then
+                DrawRectangle = New Rectangle(SpaceFromEdgePixel, OrgImgHeight - WMimgHeight * (PercentageOfWaterMarkImageResize / 100) - SpaceFromEdgePixel, WMimgWidth * (PercentageOfWaterMarkImageResize / 100), WMimgHeight * (PercentageOfWaterMarkImageResize / 100))
+            ElseIf Position = WaterMarkPosition.BottmRight Then
+                DrawRectangle = New Rectangle(OrgImgWidth - SpaceFromEdgePixel - WMimgWidth * (PercentageOfWaterMarkImageResize / 100), OrgImgHeight - WMimgHeight * (PercentageOfWaterMarkImageResize / 100) - SpaceFromEdgePixel, WMimgWidth * (PercentageOfWaterMarkImageResize / 100), WMimgHeight * (PercentageOfWaterMarkImageResize / 100))
+            ElseIf Position = WaterMarkPosition.Center Then
+                DrawRectangle = New Rectangle(OrgImgWidth / 2 - SpaceFromEdgePixel - WMimgWidth * (PercentageOfWaterMarkImageResize / 100) / 2, OrgImgHeight / 2 - SpaceFromEdgePixel - WMimgHeight * (PercentageOfWaterMarkImageResize / 100) / 2, WMimgWidth * (PercentageOfWaterMarkImageResize / 100), WMimgHeight * (PercentageOfWaterMarkImageResize / 100))
+
+            End If
+
+            'Draw the WaterMark Image to the original Picture
+            gr.DrawImage(bwmark, DrawRectangle, 0, 0, WMimgWidth, WMimgHeight, GraphicsUnit.Pixel, imgAttributes)
+
+            File.Delete(strDirectory & ImageURL)
+            b.Save(strDirectory & ImageURL, ImageEncoder, encoder_params)
+
+            bwmark.Dispose()
+            b.Dispose()
+        End Sub
+        Public Sub AddTextWatermark(ByVal ImageURL As String, ByVal WatermarkText As String, ByVal WaterMarkFontSytle As FontStyle, ByVal FontSize As Integer, ByVal FontColor As Color, ByVal SpaceFromEdgePixel As Integer, ByVal Position As WaterMarkPosition, ByVal WaterMarkOpasity As Integer)
+            'Get Full Directory
+            Dim strDirectory = Server.MapPath("~/")
+            If Not strDirectory.EndsWith("\") Then strDirectory &= "\"
+            Dim fs As New FileStream(strDirectory & ImageURL, FileMode.Open)
+            Dim Image As Bitmap = Bitmap.FromStream(fs)
+            fs.Close()
+
+            Dim Font As New Font("Arial", FontSize, WaterMarkFontSytle, GraphicsUnit.Pixel)
+            Dim WaterMarkTextColor As Color = Color.FromArgb(WaterMarkOpasity, FontColor)
+            Dim SolidTextBrush As Brush = New SolidBrush(WaterMarkTextColor)
+
+            'For Placing Text
+            Dim DrawRectangle As New Point
+            Dim ImageEncoder As ImageCodecInfo = ImageCodecInfo.GetImageEncoders()(1)
+            Dim encoder_params As New EncoderParameters(1)
+            encoder_params.Param(0) = New EncoderParameter(Encoder.Quality, 100L)
+            If Position = WaterMarkPosition.TopLeft Then
+                DrawRectangle = New Point(SpaceFromEdgePixel, SpaceFromEdgePixel)
+            ElseIf Position = WaterMarkPosition.TopRight Then
+                'WatermarkText.Length * FontSize =Text Witdh
+                DrawRectangle = New Point(Image.Width - SpaceFromEdgePixel - FontSize * WatermarkText.Length, SpaceFromEdgePixel)
+            ElseIf Position = WaterMarkPosition.BottomLeft Then
+                DrawRectangle = New Point(SpaceFromEdgePixel, Image.Height - FontSize - SpaceFromEdgePixel)
+            ElseIf Position = WaterMarkPosition.BottmRight Then
+                DrawRectangle = New Point(Image.Width - SpaceFromEdgePixel - FontSize * WatermarkText.Length, Image.Height - FontSize - SpaceFromEdgePixel)
+            ElseIf Position = WaterMarkPosition.Center Then
+                DrawRectangle = New Point(Image.Width / 2 - SpaceFromEdgePixel - FontSize * WatermarkText.Length / 2, Image.Height / 2 - SpaceFromEdgePixel - FontSize / 2)
+
+            End If
+            Dim GR As Graphics = Graphics.FromImage(Image)
+            GR.DrawString(WatermarkText, Font, SolidTextBrush, DrawRectangle)
+
+
+            IO.File.Delete(strDirectory & ImageURL)
+            Image.Save(strDirectory & ImageURL, ImageEncoder, encoder_params)
+            Image.Dispose()
+            GR.Dispose()
+        End Sub
+        'Private Method
+        Private Shared Function BitmapTypeCheck(ByVal PostedFile As System.Web.HttpPostedFile) As Bitmap
+            Dim bmpPostedPicture As Bitmap = Nothing
+
+            If PostedFile.ContentType.StartsWith("image") Then
+                Try
+                    bmpPostedPicture = New Bitmap(PostedFile.InputStream)
+                Catch e As ArgumentException
+                    If bmpPostedPicture IsNot Nothing Then bmpPostedPicture.Dispose()
+                    ' It is possible that ASP will accept a file as "image" but GDI+ will not
+
+                    Throw New ApplicationException("Sorry, this is not an image file.<BR>" & _
+                        "Please use an image file instead.")
+                End Try
+            Else
+                ' Neither GDI+ nor ASP could decipher the file, so we know that
+                ' it definitely is not an acceptable image file
+
+                Throw New ApplicationException("Sorry, this is not an image file.<BR>" & _
+                        "Please use an image file instead.")
+            End If
+
+            Return bmpPostedPicture
+        End Function
+
+        Private Shared Function ChangeSize(ByVal SourceBitmap As Bitmap, ByVal Length As Integer, ByVal JustWidth As Boolean) As Bitmap
+            Dim w As Integer = SourceBitmap.Width
+            Dim h As Integer = SourceBitmap.Height
+            Dim Ratio As Double
+            If JustWidth = True Then
+                ' First figure out if the scaling is necessary
+                If SourceBitmap.Width > Length Then
+                    w = Length
+                    Ratio = w / SourceBitmap.Width
+                    h = SourceBitmap.Height * Ratio
+                End If
+            Else
+                If SourceBitmap.Width > Length AndAlso SourceBitmap.Width >= SourceBitmap.Height Then
+                    ' Width is the greater value, so it gets the length
+                    w = Length
+                    ' Get the ratio so we can calculate the height
+                    Ratio = w / SourceBitmap.Width
+                    ' Now multiply the ratio by the height to scale it
+                    h = SourceBitmap.Height * Ratio
+                ElseIf SourceBitmap.Height > Length AndAlso SourceBitmap.Height >= SourceBitmap.Width Then
+                    ' Height is the greater value, so it gets the length
+                    h = Length
+                    ' Get the ratio so we can calculate the width
+                    Ratio = h / SourceBitmap.Height
+                    ' Now multiply the ratio by the width to scale it
+                    w = SourceBitmap.Width * Ratio
+                End If
+            End If
+            ' Setup the position where the resized image will be placed
+            Dim DestX As Integer = 0
+            Dim DestY As Integer = 0
+
+            ' Create the Bitmap that will be returned.
+            Dim bmp As New Bitmap(w, h)
+            ' Create a Graphics object to modify the Bitmap image file
+            Dim g As Graphics = Graphics.FromImage(bmp)
+            ' The setting that will create the best looking resized image
+            g.InterpolationMode = InterpolationMode.HighQualityBicubic
+            ' We dont want a "tiny" picture to be blured, so we use this
+            g.SmoothingMode = SmoothingMode.HighQuality
+            ' When drawing the image use actual pixels in the original image, not infringing into any adjacent pixels
+            g.PixelOffsetMode = PixelOffsetMode.HighQuality
+            ' Maximize the presentation quality for compositing images
+            g.CompositingQuality = CompositingQuality.HighQuality
+            ' Draw the Image from the original onto the new bitmap with the new dimension
+            g.DrawImage(SourceBitmap, DestX, DestY, w, h)
+            g.Dispose()
+
+            ' Return the bitmap with changed dimensions
+            Return bmp
+        End Function
+
+        Private Shared Function GetEncoderInfo(ByVal format As ImageFormat) As ImageCodecInfo
+            'Common Method for gettin ImageEncoderInfo
+            Dim j As Integer
+            Dim encoders() As ImageCodecInfo
+
+            encoders = ImageCodecInfo.GetImageEncoders()
+
+            j = 0
+            While j < encoders.Length
+                If encoders(j).FormatID = format.Guid Then
+                    Return encoders(j)
+                End If
+                j = j + 1
+            End While
+            Return Nothing
+        End Function
+    End Class
+End Namespace
