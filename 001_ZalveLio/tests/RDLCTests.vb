@@ -1,0 +1,63 @@
+Imports System.IO
+Imports System.Web
+Imports Xunit
+
+Public Class RDLCTests
+    ''' <summary>Captures what ASP.NET sends for one request, as the host would.</summary>
+    Friend Class CapturedRequest
+        Inherits Hosting.SimpleWorkerRequest
+        Public ReadOnly Headers As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+        Public ReadOnly Body As New MemoryStream
+
+        Public Sub New()
+            MyBase.New("/", Path.GetTempPath(), "report.aspx", "", TextWriter.Null)
+        End Sub
+
+        Public Overrides Sub SendKnownResponseHeader(index As Integer, value As String)
+            Headers(GetKnownResponseHeaderName(index)) = value
+        End Sub
+
+        Public Overrides Sub SendUnknownResponseHeader(name As String, value As String)
+            Headers(name) = value
+        End Sub
+
+        Public Overrides Sub SendResponseFromMemory(data As Byte(), length As Integer)
+            Body.Write(data, 0, length)
+        End Sub
+    End Class
+
+    Private Shared Function NewReport(definitionPath As String) As RDLC.RDLC
+        Dim table As New DataTable("Sales")
+        table.Columns.Add("Item")
+        table.Columns.Add("Amount", GetType(Integer))
+        table.Rows.Add("Shophouse", 120)
+        table.Rows.Add("Condo", 80)
+        Dim report As New RDLC.RDLC(definitionPath, "Monthly")
+        report.AddDatabase(table)
+        report.AddParameter("Month", "June")
+        report.AddParameter("Branch", "KL")
+        Return report
+    End Function
+
+    <Fact>
+    Public Sub ExportReport_AsPdf_WritesTheRenderedFileAsAnAttachment()
+        Dim definition = Path.GetTempFileName()
+        File.WriteAllText(definition, "<Report />")
+        Dim request As New CapturedRequest
+        NewReport(definition).ExportReport(RDLC.RDLC.ExportTypeFormat.PDF, New HttpContext(request))
+
+        Assert.StartsWith("application/pdf", request.Headers("Content-Type"))
+        Assert.Equal("attachment;filename=Monthly.pdf", request.Headers("content-disposition"))
+        Dim body = Text.Encoding.UTF8.GetString(request.Body.ToArray())
+        Assert.Contains("Parameter Month = June", body)
+        Assert.Contains("Parameter Branch = KL", body)
+        Assert.Contains("Shophouse" & vbTab & "120", body)
+        Assert.Contains("Condo" & vbTab & "80", body)
+    End Sub
+
+    <Fact>
+    Public Sub ExportReport_WithAMissingDefinition_Fails()
+        Dim report = NewReport(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".rdlc"))
+        Assert.ThrowsAny(Of IOException)(Sub() report.ExportReport(RDLC.RDLC.ExportTypeFormat.PDF, New HttpContext(New CapturedRequest)))
+    End Sub
+End Class
