@@ -1,0 +1,27 @@
+Imports Xunit
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>Where the tests reach the SQL Server stand-in that ./test.sh starts.</summary>
+Friend Module TestServer
+    Public ReadOnly DataSource As String = "127.0.0.1," & If(Environment.GetEnvironmentVariable("SQLSERVER_PORT"), "1433")
+    Public Const Catalog As String = "teldavel"
+    Public Const UserId As String = "sa"
+    Public ReadOnly Password As String = If(Environment.GetEnvironmentVariable("SQLSERVER_PASSWORD"), "Teldavel#Test1")
+
+    Public Function NewDatabase() As Database.Database
+        Return New Database.Database(DataSource, Catalog, UserId, Password)
+    End Function
+
+    Public Function Query(sql As String) As DataTable
+        Dim db = NewDatabase()
+        Dim table As New DataTable
+        db.dbVariable.SQLString = sql
+        db.FillData(table, "Result", Database.Database.SQLCommandType.NormalString)
+        Return table
+    End Function
+
+    Public Function UniqueName(prefix As String) As String
+        Return prefix & Guid.NewGuid().ToString("N").Substring(0, 12)
+    End Function
+End Module
