@@ -12,6 +12,7 @@
 //  - CAST(x AS uniqueidentifier|datetime|datetime2|date) becomes CAST(x AS TEXT), since SQLite
 //    would turn the text into a number (the client still gets the type the CAST names);
 //  - a SELECT on the line after INSERT ... VALUES (...) gets the ";" before it.
+// A computed column reaches the client in the type its CAST names, in the statement or in a view.
 // CREATE PROCEDURE name @param type [= default] [OUTPUT], ... AS body is kept by the stand-in; in a
 // body, DECLARE @v type [= expr] and SET @v = expr are run by the stand-in, not by SQLite.
 // T-SQL functions supplied as SQLite functions: GETDATE(), NEWID(), ISNULL(a, b), LEN(s), and
@@ -42,6 +43,7 @@ class Engine : IDisposable
     public const string DateFormat = "yyyy-MM-dd HH:mm:ss.fff";
     public static readonly object Gate = new object();
     static readonly Dictionary<string, Procedure> Procedures = new Dictionary<string, Procedure>(StringComparer.OrdinalIgnoreCase);
+    static readonly Dictionary<string, string> ViewCasts = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
     static SqliteConnection keeper;
 
     readonly SqliteConnection db = Open();
@@ -112,6 +114,8 @@ class Engine : IDisposable
                 variables[assign.Groups["name"].Value] = assign.Groups["value"].Success ? Evaluate(assign.Groups["value"].Value, variables) : null;
             else
                 results.Add(Execute(statement, variables));
+            if (Regex.IsMatch(statement, @"^CREATE\s+VIEW\b", RegexOptions.IgnoreCase))
+                lock (ViewCasts) foreach (var cast in CastTypes(statement)) ViewCasts[cast.Key] = cast.Value;
         }
         return results;
     }
@@ -166,7 +170,8 @@ class Engine : IDisposable
         {
             var name = reader.GetName(i);
             var values = result.Rows.Select(r => r[i]).Where(v => v != null).ToList();
-            var type = declared[i] ?? (casts.TryGetValue(name, out var cast) ? cast : Inferred(values));
+            string type;
+            lock (ViewCasts) type = declared[i] ?? (casts.TryGetValue(name, out var cast) || ViewCasts.TryGetValue(name, out cast) ? cast : Inferred(values));
             return (name, TdsType.ForColumn(type, values));
         }).ToList();
         result.Command = 0xC1;
