@@ -3,12 +3,11 @@
 # and stops the stand-in again.
 set -euo pipefail
 cd "$(dirname "$0")"
-export SQLSERVER_PORT="${SQLSERVER_PORT:-1433}" SQLSERVER_PASSWORD="${SQLSERVER_PASSWORD:-Teldavel#Test1}"
 dotnet build stubs/SqlServer/SqlServer.csproj -v quiet -nologo
-dotnet stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll sa "$SQLSERVER_PASSWORD" "$SQLSERVER_PORT" &
+dotnet stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll sa "Teldavel#Test1" 1433 &
 server=$!
 trap 'kill $server' EXIT
-until (echo > "/dev/tcp/127.0.0.1/$SQLSERVER_PORT") 2>/dev/null; do
+until (echo > "/dev/tcp/127.0.0.1/1433") 2>/dev/null; do
   kill -0 $server
   sleep 0.5
 done

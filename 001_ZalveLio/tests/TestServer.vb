@@ -4,10 +4,10 @@ Imports Xunit
 
 ''' <summary>Where the tests reach the SQL Server stand-in that ./test.sh starts.</summary>
 Friend Module TestServer
-    Public ReadOnly DataSource As String = "127.0.0.1," & If(Environment.GetEnvironmentVariable("SQLSERVER_PORT"), "1433")
+    Public Const DataSource As String = "127.0.0.1,1433"
     Public Const Catalog As String = "teldavel"
     Public Const UserId As String = "sa"
-    Public ReadOnly Password As String = If(Environment.GetEnvironmentVariable("SQLSERVER_PASSWORD"), "Teldavel#Test1")
+    Public Const Password As String = "Teldavel#Test1"
 
     Public Function NewDatabase() As Database.Database
         Return New Database.Database(DataSource, Catalog, UserId, Password)
