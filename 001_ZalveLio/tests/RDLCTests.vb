@@ -56,6 +56,29 @@ Public Class RDLCTests
     End Sub
 
     <Fact>
+    Public Sub ReportPage_ExportsTheRowsAndTheRunningNumberInEachFormat()
+        Dim state = UniqueName("State ")
+        Dim db = NewDatabase()
+        db.dbVariable.SQLString = "INSERT INTO AW_State (StateId, State, CreateDate, StatusDelete) VALUES (@StateId, @State, @CreateDate, 0)"
+        db.AddParameter("StateId", SqlDbType.UniqueIdentifier, Guid.NewGuid())
+        db.AddParameter("State", SqlDbType.NVarChar, state)
+        db.AddParameter("CreateDate", SqlDbType.DateTime, Today)
+        db.ExecuteQuery()
+        Dim number As Integer = 0
+        For Each export In {("PDF", "application/pdf", "pdf"), ("Excel", "application/vnd.ms-excel", "xls"), ("Image", "image/jpeg", "jpg")}
+            Dim response = Site.GetAsync("report.aspx?format=" & export.Item1).Result
+            Assert.Equal(export.Item2, response.Content.Headers.ContentType.MediaType)
+            Assert.Equal("attachment", response.Content.Headers.ContentDisposition.DispositionType)
+            Assert.Equal("States." & export.Item3, response.Content.Headers.ContentDisposition.FileName)
+            Dim body = response.Content.ReadAsStringAsync().Result
+            Assert.Contains(state & vbTab, body)
+            Dim shown = CInt(Text.RegularExpressions.Regex.Match(body, "Parameter RunningNo = (\d+)").Groups(1).Value)
+            If number > 0 Then Assert.Equal(number + 1, shown)
+            number = shown
+        Next
+    End Sub
+
+    <Fact>
     Public Sub ExportReport_WithAMissingDefinition_Fails()
         Dim report = NewReport(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".rdlc"))
         Assert.ThrowsAny(Of IOException)(Sub() report.ExportReport(RDLC.RDLC.ExportTypeFormat.PDF, New HttpContext(New CapturedRequest)))

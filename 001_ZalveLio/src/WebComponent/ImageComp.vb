@@ -24,8 +24,8 @@ Namespace WebComponent
             'set the directory
             'the complete directory
             Dim strDirectory = Server.MapPath("~/")
-            If Not strDirectory.EndsWith("\") Then strDirectory &= "\"
-            Dim _Directory As String = strDirectory & ImgDirectory & "\"
+            If Not strDirectory.EndsWith(Path.DirectorySeparatorChar) Then strDirectory &= Path.DirectorySeparatorChar
+            Dim _Directory As String = strDirectory & ImgDirectory & Path.DirectorySeparatorChar
             'check if the directory exist
             If Not Directory.Exists(_Directory) Then Directory.CreateDirectory(_Directory)
             'Set the FileName Automatically by guid
@@ -52,8 +52,8 @@ Namespace WebComponent
         Public Function UploadAnyFile(ByVal _PostedFile As System.Web.HttpPostedFile, ByVal DirectorytoUpload As String) As String
             'the complete directory
             Dim strDirectory = Server.MapPath("~/")
-            If Not strDirectory.EndsWith("\") Then strDirectory &= "\"
-            Dim _Directory As String = strDirectory & DirectorytoUpload & "\"
+            If Not strDirectory.EndsWith(Path.DirectorySeparatorChar) Then strDirectory &= Path.DirectorySeparatorChar
+            Dim _Directory As String = strDirectory & DirectorytoUpload & Path.DirectorySeparatorChar
             'check if the directory exist
             If Not Directory.Exists(_Directory) Then Directory.CreateDirectory(_Directory)
             'Set the FileName Automatically by guid
@@ -69,8 +69,8 @@ Namespace WebComponent
         Public Sub DeleteSingleFile(ByVal Directory As String, ByVal FileName As String)
             'the complete directory
             Dim strDirectory = Server.MapPath("~/")
-            If Not strDirectory.EndsWith("\") Then strDirectory &= "\"
-            Dim _Directory As String = strDirectory & Directory & "\"
+            If Not strDirectory.EndsWith(Path.DirectorySeparatorChar) Then strDirectory &= Path.DirectorySeparatorChar
+            Dim _Directory As String = strDirectory & Directory & Path.DirectorySeparatorChar
 
             Dim info As New FileInfo(_Directory & FileName)
             If info.Exists Then
@@ -81,7 +81,7 @@ Namespace WebComponent
             ' Supports wmark persentages
             'Get Full Directory
             Dim strDirectory = Server.MapPath("~/")
-            If Not strDirectory.EndsWith("\") Then strDirectory &= "\"
+            If Not strDirectory.EndsWith(Path.DirectorySeparatorChar) Then strDirectory &= Path.DirectorySeparatorChar
 
             'Get the Original Picture and The Watermark Picture
             Dim fs As New FileStream(strDirectory & ImageURL, FileMode.Open)
@@ -145,7 +145,7 @@ Namespace WebComponent
         Public Sub AddTextWatermark(ByVal ImageURL As String, ByVal WatermarkText As String, ByVal WaterMarkFontSytle As FontStyle, ByVal FontSize As Integer, ByVal FontColor As Color, ByVal SpaceFromEdgePixel As Integer, ByVal Position As WaterMarkPosition, ByVal WaterMarkOpasity As Integer)
             'Get Full Directory
             Dim strDirectory = Server.MapPath("~/")
-            If Not strDirectory.EndsWith("\") Then strDirectory &= "\"
+            If Not strDirectory.EndsWith(Path.DirectorySeparatorChar) Then strDirectory &= Path.DirectorySeparatorChar
             Dim fs As New FileStream(strDirectory & ImageURL, FileMode.Open)
             Dim Image As Bitmap = Bitmap.FromStream(fs)
             fs.Close()
