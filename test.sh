@@ -7,7 +7,7 @@ cd "$(dirname "$0")"
 example/start.sh &
 site=$!
 trap 'kill $site' EXIT
-for port in 1433 8080; do
+for port in 1433 9000 8080; do
   until (echo > "/dev/tcp/127.0.0.1/$port") 2>/dev/null; do
     kill -0 $site
     sleep 0.5
