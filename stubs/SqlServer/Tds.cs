@@ -67,8 +67,7 @@ class TdsType
             case 0x26: case 0x68: case 0x6D: case 0x6E: case 0x6F: case 0x24: t.Size = r.ReadByte(); break;
             case 0x6A: case 0x6C: t.Size = r.ReadByte(); t.Precision = r.ReadByte(); t.Scale = r.ReadByte(); break;
             case 0x29: case 0x2A: case 0x2B: t.Scale = r.ReadByte(); break;
-            case 0x30: t.Size = 1; break;
-            case 0x32: t.Size = 1; break;
+            case 0x30: case 0x32: t.Size = 1; break;
             case 0x34: t.Size = 2; break;
             case 0x38: case 0x3B: t.Size = 4; break;
             case 0x7F: case 0x3E: case 0x3D: t.Size = 8; break;
@@ -371,11 +370,11 @@ class Session
     void Transaction(BinaryReader r, BinaryWriter w)
     {
         var request = r.ReadUInt16();
+        if (request == 5) transactionId++;
         var descriptor = BitConverter.GetBytes(transactionId).Prepend((byte)8).ToArray();
         if (request == 5)
         {
             engine.Begin();
-            descriptor = BitConverter.GetBytes(++transactionId).Prepend((byte)8).ToArray();
             EnvChange(w, 8, descriptor, new byte[] { 0 });
         }
         else if (request == 7 || request == 8)
