@@ -29,6 +29,14 @@ namespace Teldavel.Data.Tests
                 var project = read.AW_Location.Single(l => l.Location == "Skudai").AW_Road.Single().AW_Project.Single();
                 Assert.Equal("Taman Universiti", project.Project);
                 Assert.Equal("Johor", project.AW_Road.AW_Location.AW_State.State);
+                project.Project = "Taman Pulai";
+                db.AW_Location.Remove(read.AW_Location.Single(l => l.Location == "Kulai"));
+                Assert.Equal(2, db.SaveChanges());
+            }
+            using (var db = new teldavelEntities())
+            {
+                Assert.Equal(new[] { "Skudai" }, db.AW_Location.Where(l => l.StateId == state.StateId).Select(l => l.Location));
+                Assert.Equal("Taman Pulai", db.AW_Project.Single(p => p.RoadId == road.RoadId).Project);
             }
         }
 

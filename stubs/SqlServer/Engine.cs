@@ -6,7 +6,7 @@
 // T-SQL that SQLite cannot parse, rewritten by Translate:
 //  - the schema prefixes [dbo]. and dbo. are dropped;
 //  - N'...' literals lose their N;
-//  - INSERT without INTO gets INTO;
+//  - INSERT without INTO gets INTO, and DELETE without FROM gets FROM;
 //  - SELECT TOP (n) at the start of a statement becomes LIMIT n at its end;
 //  - @@ROWCOUNT becomes changes() and SCOPE_IDENTITY() becomes last_insert_rowid();
 //  - CAST(x AS uniqueidentifier|datetime|datetime2|date) becomes CAST(x AS TEXT), since SQLite
@@ -221,6 +221,7 @@ class Engine : IDisposable
         sql = Regex.Replace(sql, @"(\[dbo\]|\bdbo)\.", "", RegexOptions.IgnoreCase);
         sql = Regex.Replace(sql, @"(?<![\w'])N'", "'");
         sql = Regex.Replace(sql, @"^(\s*INSERT)\s+(?!INTO\b)", "$1 INTO ", RegexOptions.IgnoreCase);
+        sql = Regex.Replace(sql, @"^(\s*DELETE)\s+(?!FROM\b)", "$1 FROM ", RegexOptions.IgnoreCase);
         sql = Regex.Replace(sql, @"@@ROWCOUNT", "changes()", RegexOptions.IgnoreCase);
         sql = Regex.Replace(sql, @"scope_identity\(\)", "last_insert_rowid()", RegexOptions.IgnoreCase);
         sql = Regex.Replace(sql, @"(CAST\s*\(.+?\s+AS\s+)(uniqueidentifier|datetime2?|date)(\s*\))", "$1TEXT$3", RegexOptions.IgnoreCase | RegexOptions.Singleline);
