@@ -63,6 +63,8 @@ Public Class DatabaseTests
         Assert.Equal(1, db.ExecuteQuery(False, "DELETE FROM " & ItemsTable & " WHERE Qty = @Qty"))
         Assert.Equal(2, db.ExecuteQuery(True, "UPDATE " & ItemsTable & " SET Qty = @Qty"))
         Assert.Equal(2, Query("SELECT Qty FROM " & ItemsTable & " WHERE Qty = 1 AND Name = 'Big'").Rows.Count)
+        Assert.Throws(Of SqlException)(Sub() db.ExecuteQuery(True, "INSERT INTO " & ItemsTable & " (Qty, Missing) VALUES (1, 2)"))
+        Assert.Equal(ConnectionState.Closed, db.dbVariable.objConn.State)
     End Sub
 
     <Fact>
@@ -83,8 +85,9 @@ Public Class DatabaseTests
     End Sub
 
     <Fact>
-    Public Sub OpenConnection_WithAWrongPassword_ThrowsSqlException()
+    Public Sub OpenConnectionOrExecuteQuery_WithAWrongPassword_ThrowsSqlException()
         Dim db As New Database.Database(DataSource, Catalog, UserId, "wrong")
         Assert.Throws(Of SqlException)(Sub() db.OpenConnection())
+        Assert.Throws(Of SqlException)(Function() db.ExecuteQuery(True, "SELECT 1"))
     End Sub
 End Class

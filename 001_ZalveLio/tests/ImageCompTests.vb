@@ -71,6 +71,9 @@ Public Class ImageCompTests
         Dim name = Post(bytes, "minutes.txt", "text/plain", "action", "any")(0)
         Assert.Matches("^[0-9a-f-]{36}\.txt$", name)
         Assert.Equal(bytes, File.ReadAllBytes(Path.Combine(Images, name)))
+        Dim refused = Post(bytes, "minutes.ASPX", "text/plain", "action", "any")
+        Assert.Equal("", refused(0))
+        Assert.Contains("not allowed", refused(1))
 
         Dim other = Post(bytes, "other.txt", "text/plain", "action", "any")(0)
         Assert.Equal("", Post(Nothing, "", "", "action", "delete", "name", name)(1))

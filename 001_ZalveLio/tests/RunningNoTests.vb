@@ -46,18 +46,46 @@ Public Class RunningNoTests
     End Sub
 
     <Fact>
-    Public Sub GetNewRunningNumResetOnDate_CreatesItsRow_AddsTheSameDay()
-        Assert.Equal(2, NewRunningNo().GetNewRunningNumResetOnDate(RunType, 2))
-        Assert.Equal(2, Stored()(0)("CurrentNo"))
-        Assert.Equal(Today, CDate(Stored()(0)("LastDateTime")).Date)
-        Assert.Equal(5, NewRunningNo().GetNewRunningNumResetOnDate(RunType, 3))
+    Public Sub GetNewRunningNumResetOnDate_CreatesItsRow_AddsTheSameDay_WhateverTheDateSeparator()
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Assert.Equal(2, NewRunningNo().GetNewRunningNumResetOnDate(RunType, 2))
+            Assert.Equal(2, Stored()(0)("CurrentNo"))
+            Assert.Equal(Today, CDate(Stored()(0)("LastDateTime")).Date)
+            Assert.Equal(5, NewRunningNo().GetNewRunningNumResetOnDate(RunType, 3))
 
-        Dim db = NewDatabase()
-        db.OpenConnection()
-        Assert.Equal(6, New RunningNo.RunningNo().GetNewRunningNumResetOnDate(db, RunType))
-        db.CloseConnection()
-        Assert.Equal(1, Stored().Count)
-        Assert.Equal(6, Stored()(0)("CurrentNo"))
+            Dim db = NewDatabase()
+            db.OpenConnection()
+            Assert.Equal(6, New RunningNo.RunningNo().GetNewRunningNumResetOnDate(db, RunType))
+            db.CloseConnection()
+            Assert.Equal(1, Stored().Count)
+            Assert.Equal(6, Stored()(0)("CurrentNo"))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ConcurrentCalls_HandOutEachNumberOnce()
+        Store(0, Now)
+        Dim daily = UniqueName("Daily")
+        Dim calls = Enumerable.Range(0, 16).Select(Function(i) Task.Run(
+            Function()
+                If i Mod 2 = 0 Then Return (CInt(NewRunningNo().GetNewRunningNo(RunType)), NewRunningNo().GetNewRunningNumResetOnDate(daily))
+                Dim db = NewDatabase()
+                db.OpenConnection()
+                Try
+                    Return (CInt(NewRunningNo().GetNewRunningNo(db, RunType)), NewRunningNo().GetNewRunningNumResetOnDate(db, daily))
+                Finally
+                    db.CloseConnection()
+                End Try
+            End Function)).ToArray()
+        Task.WaitAll(calls)
+        Assert.Equal(Enumerable.Range(1, 16), calls.Select(Function(c) c.Result.Item1).OrderBy(Function(n) n))
+        Assert.Equal(Enumerable.Range(1, 16), calls.Select(Function(c) c.Result.Item2).OrderBy(Function(n) n))
+        Assert.Equal(16, Stored()(0)("CurrentNo"))
+        Assert.Equal(1, Query("SELECT CurrentNo FROM aw_runningNo WHERE RunType = '" & daily & "'").Rows.Count)
     End Sub
 
     <Fact>

@@ -1,7 +1,8 @@
 // Stand-in for Microsoft.Reporting.WebForms (ReportViewer for WebForms), which no registry serves.
 // It is not a renderer: Render reads the report definition at ReportPath and returns a plain text
 // rendering of what it was given (the report's name, its parameters, the rows of its data sources),
-// with the MIME type and extension of the format asked for. Only the members RDLC.vb calls exist.
+// with the MIME type and extension of the format asked for (PDF, Excel, or Image: TIFF, or JPEG when
+// the device info's OutputFormat says so). Only the members RDLC.vb calls exist.
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
@@ -35,7 +36,9 @@ namespace Microsoft.Reporting.WebForms
             {
                 case "PDF": mimeType = "application/pdf"; fileNameExtension = "pdf"; break;
                 case "Excel": mimeType = "application/vnd.ms-excel"; fileNameExtension = "xls"; break;
-                case "JPEG": mimeType = "image/jpeg"; fileNameExtension = "jpg"; break;
+                case "Image":
+                    var jpeg = deviceInfo != null && XElement.Parse(deviceInfo).Element("OutputFormat")?.Value == "JPEG";
+                    mimeType = jpeg ? "image/jpeg" : "image/tiff"; fileNameExtension = jpeg ? "jpg" : "tif"; break;
                 default: throw new ArgumentException("Unsupported rendering format: " + format, nameof(format));
             }
             XDocument.Load(ReportPath); // a missing or broken definition fails here

@@ -1,10 +1,11 @@
 // Stand-in for SQL Server (see Tds.cs): the part that hands the statements to SQLite.
 // All client connections share one in-memory database, loaded from teldavel.sql at start; each
 // client connection has its own SQLite connection, so a transaction stays on the one that began it.
+// One transaction is open at a time: a second BEGIN waits until the first ends, as a locked row would.
 // GUIDs are kept as lower-case "d" text and dates as "yyyy-MM-dd HH:mm:ss.fff" text.
 //
 // T-SQL that SQLite cannot parse, rewritten by Translate:
-//  - the schema prefixes [dbo]. and dbo. are dropped;
+//  - the schema prefixes [dbo]. and dbo. are dropped, and so are table hints such as WITH (UPDLOCK);
 //  - N'...' literals lose their N;
 //  - INSERT without INTO gets INTO, and DELETE without FROM gets FROM;
 //  - SELECT TOP (n) at the start of a statement becomes LIMIT n at its end;
@@ -45,6 +46,7 @@ class Engine : IDisposable
     static readonly Dictionary<string, Procedure> Procedures = new Dictionary<string, Procedure>(StringComparer.OrdinalIgnoreCase);
     static readonly Dictionary<string, string> ViewCasts = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
     static SqliteConnection keeper;
+    static Engine holder;
 
     readonly SqliteConnection db = Open();
     SqliteTransaction transaction;
@@ -81,13 +83,27 @@ class Engine : IDisposable
 
     static string Text(object value) => value is null || value is DBNull ? null : Convert.ToString(value, CultureInfo.InvariantCulture);
 
-    public void Begin() => transaction = db.BeginTransaction();
+    /// <summary>Called under Gate, which it gives up while another engine's transaction is open.</summary>
+    public void Begin()
+    {
+        while (holder != null && holder != this) Monitor.Wait(Gate);
+        transaction = db.BeginTransaction();
+        holder = this;
+    }
 
-    public void Commit() { transaction?.Commit(); transaction = null; }
+    public void Commit() { transaction?.Commit(); End(); }
 
-    public void Rollback() { transaction?.Rollback(); transaction = null; }
+    public void Rollback() { transaction?.Rollback(); End(); }
 
-    public void Dispose() { transaction?.Dispose(); db.Dispose(); }
+    public void Dispose() { transaction?.Dispose(); End(); db.Dispose(); }
+
+    void End()
+    {
+        transaction = null;
+        if (holder != this) return;
+        holder = null;
+        Monitor.PulseAll(Gate);
+    }
 
     static string Key(string name) => name.TrimStart('@');
 
@@ -220,6 +236,7 @@ class Engine : IDisposable
     {
         sql = Regex.Replace(sql, @"(\[dbo\]|\bdbo)\.", "", RegexOptions.IgnoreCase);
         sql = Regex.Replace(sql, @"(?<![\w'])N'", "'");
+        sql = Regex.Replace(sql, @"\s+WITH\s*\(\s*\w+(\s*,\s*\w+)*\s*\)", "", RegexOptions.IgnoreCase);
         sql = Regex.Replace(sql, @"^(\s*INSERT)\s+(?!INTO\b)", "$1 INTO ", RegexOptions.IgnoreCase);
         sql = Regex.Replace(sql, @"^(\s*DELETE)\s+(?!FROM\b)", "$1 FROM ", RegexOptions.IgnoreCase);
         sql = Regex.Replace(sql, @"@@ROWCOUNT", "changes()", RegexOptions.IgnoreCase);

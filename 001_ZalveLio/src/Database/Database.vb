@@ -81,7 +81,7 @@ Namespace Database
                 ' statement.
                 dbVariable.ObjCmd.Parameters.Add(Name, Type).Value = Value
             Catch ex As SqlException
-                Throw New Exception(ex.Message, ex.InnerException)
+                Throw New Exception(ex.Message, ex)
 
             End Try
 
@@ -141,7 +141,7 @@ Namespace Database
                 ' and rows are added to it if it already exists.
                 dbVariable.ObjDataAdapter.Fill(oDataSet, TableName)
             Catch ex As SqlException
-                Throw New Exception(ex.Message, ex.InnerException)
+                Throw New Exception(ex.Message, ex)
             Finally
                 ' The command is always dropped, so parameters never carry over to the next call.
                 dbVariable.ObjCmd.Dispose()
@@ -192,7 +192,7 @@ Namespace Database
                 ' The name is set after Fill, so it overrides anything Fill assigned.
                 oDataTable.TableName = TableName
             Catch ex As SqlException
-                Throw New Exception(ex.Message, ex.InnerException)
+                Throw New Exception(ex.Message, ex)
             Finally
                 dbVariable.ObjCmd.Dispose()
                 dbVariable.ObjCmd = Nothing
@@ -207,12 +207,14 @@ Namespace Database
         ''' WithDispose is False, the command and its parameters are kept for the next call.
         ''' </summary>
         Public Function ExecuteQuery(Optional ByVal WithDispose As Boolean = True, Optional ByVal StrSQL As String = "") As Integer
+            Dim blnOpenedHere As Boolean = False
             Try
                 ' On a closed connection the call opens it, runs without any transaction and
-                ' closes it again. On an open connection it stays open and uses
-                ' dbVariable.objTrans if one is set.
+                ' closes it again, in Finally, so also when the statement fails. On an open
+                ' connection it stays open and uses dbVariable.objTrans if one is set.
                 If dbVariable.objConn.State = ConnectionState.Closed Then
                     dbVariable.objConn.Open()
+                    blnOpenedHere = True
                     If Not StrSQL = "" Then
                         If dbVariable.ObjCmd Is Nothing Then
                             dbVariable.ObjCmd = New SqlCommand(StrSQL, dbVariable.objConn)
@@ -230,7 +232,6 @@ Namespace Database
 
                     End If
                     Dim i As Integer = dbVariable.ObjCmd.ExecuteNonQuery()
-                    dbVariable.objConn.Close()
                     Return i
                 Else
                     If dbVariable.objTrans Is Nothing Then
@@ -278,10 +279,12 @@ Namespace Database
             Catch ex As Exception
                 Throw ex
             Finally
-                If WithDispose Then
+                ' No command exists when opening the connection failed before any parameter was added.
+                If WithDispose AndAlso dbVariable.ObjCmd IsNot Nothing Then
                     dbVariable.ObjCmd.Dispose()
                     dbVariable.ObjCmd = Nothing
                 End If
+                If blnOpenedHere Then dbVariable.objConn.Close()
             End Try
 
         End Function
@@ -308,7 +311,7 @@ Namespace Database
                 dbVariable.objTrans.Dispose()
                 dbVariable.objTrans = Nothing
             Catch ex As SqlException
-                Throw New Exception(ex.Message, ex.InnerException)
+                Throw New Exception(ex.Message, ex)
             End Try
         End Sub
 
@@ -322,7 +325,7 @@ Namespace Database
                 dbVariable.objTrans.Dispose()
                 dbVariable.objTrans = Nothing
             Catch ex As SqlException
-                Throw New Exception(ex.Message, ex.InnerException)
+                Throw New Exception(ex.Message, ex)
             End Try
         End Sub
     End Class

@@ -87,7 +87,8 @@ Public Class RDLC
                     HttpResponseValue.Response.BinaryWrite(bytesvardesc)
                     HttpResponseValue.Response.Flush()
                 Case ExportTypeFormat.Image
-                    myResultImage = RDLCToManip.Render("JPEG", Nothing, mimeType, encoding, extension, streamids, warnings)
+                    ' The renderer is named Image; its device info picks JPEG over its default, TIFF.
+                    myResultImage = RDLCToManip.Render("Image", "<DeviceInfo><OutputFormat>JPEG</OutputFormat></DeviceInfo>", mimeType, encoding, extension, streamids, warnings)
                     HttpResponseValue.Response.ContentType = mimeType
                     HttpResponseValue.Response.AddHeader("content-disposition", "attachment;filename=" & strReportName & "." & extension)
                     HttpResponseValue.Response.BinaryWrite(myResultImage)

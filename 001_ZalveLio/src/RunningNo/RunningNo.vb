@@ -35,39 +35,57 @@ Public Class RunningNo
         Dim intCurrentNo As Integer
 
         myTalmeTecDB.OpenConnection()
-        myTalmeTecDB.dbVariable.SQLString = "SELECT CurrentNo FROM aw_runningNo WHERE UPPER(RTRIM(LTRIM(RunType)))=@RunType"
-        myTalmeTecDB.AddParameter("RunType", SqlDbType.NVarChar, Trim(RunType).ToUpper)
-        myTalmeTecDB.FillData(rData, "RunningNo", Database.Database.SQLCommandType.NormalString, Nothing)
-        ' A NULL CurrentNo becomes an empty string, and converting that to Integer throws.
-        intCurrentNo = CType(If(rData.Rows.Count = 0, 0, CType(rData.Rows(0).Item(0).ToString, Integer)), Integer)
-        ' Stored 41 with IncreaseBy 5 writes and returns 46.
-        intCurrentNo += IncreaseBy
+        Try
+            ' The transaction and the row's lock keep a concurrent call waiting from the read to the write.
+            myTalmeTecDB.InitDbTrans()
+            myTalmeTecDB.dbVariable.SQLString = "SELECT CurrentNo FROM aw_runningNo WITH (UPDLOCK, HOLDLOCK) WHERE UPPER(RTRIM(LTRIM(RunType)))=@RunType"
+            myTalmeTecDB.AddParameter("RunType", SqlDbType.NVarChar, Trim(RunType).ToUpper)
+            myTalmeTecDB.FillData(rData, "RunningNo", Database.Database.SQLCommandType.NormalString, Nothing)
+            ' A NULL CurrentNo becomes an empty string, and converting that to Integer throws.
+            intCurrentNo = CType(If(rData.Rows.Count = 0, 0, CType(rData.Rows(0).Item(0).ToString, Integer)), Integer)
+            ' Stored 41 with IncreaseBy 5 writes and returns 46.
+            intCurrentNo += IncreaseBy
 
-        myTalmeTecDB.dbVariable.SQLString = "UPDATE aw_runningNo SET CurrentNo = @CurrentNo WHERE UPPER(RTRIM(LTRIM(RunType)))=@RunType"
-        myTalmeTecDB.AddParameter("CurrentNo", SqlDbType.Int, intCurrentNo)
-        myTalmeTecDB.AddParameter("RunType", SqlDbType.NVarChar, Trim(RunType).ToUpper)
-        myTalmeTecDB.ExecuteQuery(True, "")
-        myTalmeTecDB.CloseConnection()
+            myTalmeTecDB.dbVariable.SQLString = "UPDATE aw_runningNo SET CurrentNo = @CurrentNo WHERE UPPER(RTRIM(LTRIM(RunType)))=@RunType"
+            myTalmeTecDB.AddParameter("CurrentNo", SqlDbType.Int, intCurrentNo)
+            myTalmeTecDB.AddParameter("RunType", SqlDbType.NVarChar, Trim(RunType).ToUpper)
+            myTalmeTecDB.ExecuteQuery(True, "")
+            myTalmeTecDB.DbTransCommit()
+        Finally
+            ' Closing also rolls back a transaction that an error left open.
+            myTalmeTecDB.CloseConnection()
+        End Try
         Return intCurrentNo
     End Function
 
     ''' <summary>
-    ''' Same as the overload above, but on the caller's Database object. This method does not open
-    ''' or close the connection.
+    ''' Same as the overload above, but on the caller's Database object. This method leaves the
+    ''' connection open or closed, as it found it.
     ''' </summary>
     Public Function GetNewRunningNo(ByVal DatabaseObject As Database.Database, ByVal RunType As String, Optional ByVal IncreaseBy As Integer = 1) As String
         Dim rData As New DataTable
         Dim intCurrentNo As Integer
-        DatabaseObject.dbVariable.SQLString = "SELECT CurrentNo FROM aw_runningNo WHERE UPPER(RTRIM(LTRIM(RunType)))=@RunType"
-        DatabaseObject.AddParameter("RunType", SqlDbType.NVarChar, Trim(RunType).ToUpper)
-        DatabaseObject.FillData(rData, "RunningNo", Database.Database.SQLCommandType.NormalString, Nothing)
-        intCurrentNo = CType(If(rData.Rows.Count = 0, 0, CType(rData.Rows(0).Item(0).ToString, Integer)), Integer)
-        intCurrentNo += IncreaseBy
+        ' Without a transaction of the caller's, one of its own keeps a concurrent call waiting from
+        ' the read to the write, and a connection that was closed is closed again.
+        Dim blnOwnTrans As Boolean = DatabaseObject.dbVariable.objTrans Is Nothing
+        Dim blnWasClosed As Boolean = DatabaseObject.dbVariable.objConn.State = ConnectionState.Closed
+        If blnOwnTrans Then DatabaseObject.InitDbTrans()
+        Try
+            DatabaseObject.dbVariable.SQLString = "SELECT CurrentNo FROM aw_runningNo WITH (UPDLOCK, HOLDLOCK) WHERE UPPER(RTRIM(LTRIM(RunType)))=@RunType"
+            DatabaseObject.AddParameter("RunType", SqlDbType.NVarChar, Trim(RunType).ToUpper)
+            DatabaseObject.FillData(rData, "RunningNo", Database.Database.SQLCommandType.NormalString, Nothing)
+            intCurrentNo = CType(If(rData.Rows.Count = 0, 0, CType(rData.Rows(0).Item(0).ToString, Integer)), Integer)
+            intCurrentNo += IncreaseBy
 
-        DatabaseObject.dbVariable.SQLString = "UPDATE aw_runningNo SET CurrentNo = @CurrentNo WHERE UPPER(RTRIM(LTRIM(RunType)))=@RunType"
-        DatabaseObject.AddParameter("CurrentNo", SqlDbType.Int, intCurrentNo)
-        DatabaseObject.AddParameter("RunType", SqlDbType.NVarChar, Trim(RunType).ToUpper)
-        DatabaseObject.ExecuteQuery(True, "")
+            DatabaseObject.dbVariable.SQLString = "UPDATE aw_runningNo SET CurrentNo = @CurrentNo WHERE UPPER(RTRIM(LTRIM(RunType)))=@RunType"
+            DatabaseObject.AddParameter("CurrentNo", SqlDbType.Int, intCurrentNo)
+            DatabaseObject.AddParameter("RunType", SqlDbType.NVarChar, Trim(RunType).ToUpper)
+            DatabaseObject.ExecuteQuery(True, "")
+            If blnOwnTrans Then DatabaseObject.DbTransCommit()
+        Finally
+            If blnOwnTrans AndAlso DatabaseObject.dbVariable.objTrans IsNot Nothing Then DatabaseObject.DbTransRollback()
+            If blnWasClosed Then DatabaseObject.CloseConnection()
+        End Try
         Return intCurrentNo
     End Function
 
@@ -81,38 +99,47 @@ Public Class RunningNo
         Dim intCurrentNo As Integer
         intCurrentNo = 0
 
-        DatabaseObject.dbVariable.SQLString = "SELECT CurrentNo,CONVERT(VARCHAR(10), LastDateTime, 101) AS LastDateTime FROM aw_runningNo WHERE UPPER(RTRIM(LTRIM(RunType)))=@RunType"
-        DatabaseObject.AddParameter("RunType", SqlDbType.NVarChar, Trim(RunType).ToUpper)
-        DatabaseObject.FillData(rData, "RunningNo", Database.Database.SQLCommandType.NormalString, Nothing)
+        Dim blnOwnTrans As Boolean = DatabaseObject.dbVariable.objTrans Is Nothing
+        Dim blnWasClosed As Boolean = DatabaseObject.dbVariable.objConn.State = ConnectionState.Closed
+        If blnOwnTrans Then DatabaseObject.InitDbTrans()
+        Try
+            DatabaseObject.dbVariable.SQLString = "SELECT CurrentNo,CONVERT(VARCHAR(10), LastDateTime, 101) AS LastDateTime FROM aw_runningNo WITH (UPDLOCK, HOLDLOCK) WHERE UPPER(RTRIM(LTRIM(RunType)))=@RunType"
+            DatabaseObject.AddParameter("RunType", SqlDbType.NVarChar, Trim(RunType).ToUpper)
+            DatabaseObject.FillData(rData, "RunningNo", Database.Database.SQLCommandType.NormalString, Nothing)
 
-        If rData.Rows.Count = 0 Then
-            intCurrentNo += IncreaseBy
-        ElseIf rData.Rows(0).Item("LastDateTime").ToString <> Format(Now, "MM/dd/yyyy") Then
-            intCurrentNo += IncreaseBy
-        Else
-            ' Same date: 57 becomes 58. A NULL CurrentNo makes CInt throw.
-            intCurrentNo = CInt(rData.Rows(0).Item("CurrentNo"))
-            intCurrentNo += IncreaseBy
-        End If
+            If rData.Rows.Count = 0 Then
+                intCurrentNo += IncreaseBy
+            ElseIf rData.Rows(0).Item("LastDateTime").ToString <> Now.ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture) Then
+                intCurrentNo += IncreaseBy
+            Else
+                ' Same date: 57 becomes 58. A NULL CurrentNo makes CInt throw.
+                intCurrentNo = CInt(rData.Rows(0).Item("CurrentNo"))
+                intCurrentNo += IncreaseBy
+            End If
 
-        ' The first call for a RunType creates its row with a new GUID key.
-        If rData.Rows.Count = 0 Then
-            DatabaseObject.dbVariable.SQLString = "INSERT INTO aw_runningNo (RunNoUID,RunType,CurrentNo,LastDateTime) VALUES (@RunNoUID,@RunType,@CurrentNo,@LastDateTime)"
-            DatabaseObject.AddParameter("RunNoUID", SqlDbType.UniqueIdentifier, System.Guid.NewGuid)
-            ' RunType is stored exactly as passed. Later lookups still match because the WHERE
-            ' clause trims and upper-cases the column.
-            DatabaseObject.AddParameter("RunType", SqlDbType.NVarChar, RunType)
-            DatabaseObject.AddParameter("CurrentNo", SqlDbType.Int, intCurrentNo)
-            DatabaseObject.AddParameter("LastDateTime", SqlDbType.DateTime, Now)
-        Else
-            DatabaseObject.dbVariable.SQLString = "UPDATE aw_runningNo SET CurrentNo=@CurrentNo, LastDateTime=@LastDateTime WHERE UPPER(RTRIM(LTRIM(RunType)))=@RunType"
-            DatabaseObject.AddParameter("CurrentNo", SqlDbType.Int, intCurrentNo)
-            ' Stamping the current time means the next call compares against today.
-            DatabaseObject.AddParameter("LastDateTime", SqlDbType.DateTime, Now)
-            DatabaseObject.AddParameter("RunType", SqlDbType.NVarChar, Trim(RunType.ToUpper))
-        End If
+            ' The first call for a RunType creates its row with a new GUID key.
+            If rData.Rows.Count = 0 Then
+                DatabaseObject.dbVariable.SQLString = "INSERT INTO aw_runningNo (RunNoUID,RunType,CurrentNo,LastDateTime) VALUES (@RunNoUID,@RunType,@CurrentNo,@LastDateTime)"
+                DatabaseObject.AddParameter("RunNoUID", SqlDbType.UniqueIdentifier, System.Guid.NewGuid)
+                ' RunType is stored exactly as passed. Later lookups still match because the WHERE
+                ' clause trims and upper-cases the column.
+                DatabaseObject.AddParameter("RunType", SqlDbType.NVarChar, RunType)
+                DatabaseObject.AddParameter("CurrentNo", SqlDbType.Int, intCurrentNo)
+                DatabaseObject.AddParameter("LastDateTime", SqlDbType.DateTime, Now)
+            Else
+                DatabaseObject.dbVariable.SQLString = "UPDATE aw_runningNo SET CurrentNo=@CurrentNo, LastDateTime=@LastDateTime WHERE UPPER(RTRIM(LTRIM(RunType)))=@RunType"
+                DatabaseObject.AddParameter("CurrentNo", SqlDbType.Int, intCurrentNo)
+                ' Stamping the current time means the next call compares against today.
+                DatabaseObject.AddParameter("LastDateTime", SqlDbType.DateTime, Now)
+                DatabaseObject.AddParameter("RunType", SqlDbType.NVarChar, Trim(RunType.ToUpper))
+            End If
 
-        DatabaseObject.ExecuteQuery(True, "")
+            DatabaseObject.ExecuteQuery(True, "")
+            If blnOwnTrans Then DatabaseObject.DbTransCommit()
+        Finally
+            If blnOwnTrans AndAlso DatabaseObject.dbVariable.objTrans IsNot Nothing Then DatabaseObject.DbTransRollback()
+            If blnWasClosed Then DatabaseObject.CloseConnection()
+        End Try
         Return intCurrentNo
     End Function
 
@@ -126,34 +153,40 @@ Public Class RunningNo
         Dim intCurrentNo As Integer
         intCurrentNo = 0
         myTalmeTecDB.OpenConnection()
-        myTalmeTecDB.dbVariable.SQLString = "SELECT CurrentNo,CONVERT(VARCHAR(10), LastDateTime, 101) AS LastDateTime FROM aw_runningNo WHERE UPPER(RTRIM(LTRIM(RunType)))=@RunType"
-        myTalmeTecDB.AddParameter("RunType", SqlDbType.NVarChar, Trim(RunType).ToUpper)
-        myTalmeTecDB.FillData(rData, "RunningNo", Database.Database.SQLCommandType.NormalString, Nothing)
+        Try
+            myTalmeTecDB.InitDbTrans()
+            myTalmeTecDB.dbVariable.SQLString = "SELECT CurrentNo,CONVERT(VARCHAR(10), LastDateTime, 101) AS LastDateTime FROM aw_runningNo WITH (UPDLOCK, HOLDLOCK) WHERE UPPER(RTRIM(LTRIM(RunType)))=@RunType"
+            myTalmeTecDB.AddParameter("RunType", SqlDbType.NVarChar, Trim(RunType).ToUpper)
+            myTalmeTecDB.FillData(rData, "RunningNo", Database.Database.SQLCommandType.NormalString, Nothing)
 
-        If rData.Rows.Count = 0 Then
-            intCurrentNo += IncreaseBy
-        ElseIf rData.Rows(0).Item("LastDateTime").ToString <> Format(Now, "MM/dd/yyyy") Then
-            intCurrentNo += IncreaseBy
-        Else
-            intCurrentNo = CInt(rData.Rows(0).Item("CurrentNo"))
-            intCurrentNo += IncreaseBy
-        End If
+            If rData.Rows.Count = 0 Then
+                intCurrentNo += IncreaseBy
+            ElseIf rData.Rows(0).Item("LastDateTime").ToString <> Now.ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture) Then
+                intCurrentNo += IncreaseBy
+            Else
+                intCurrentNo = CInt(rData.Rows(0).Item("CurrentNo"))
+                intCurrentNo += IncreaseBy
+            End If
 
-        If rData.Rows.Count = 0 Then
-            myTalmeTecDB.dbVariable.SQLString = "INSERT INTO aw_runningNo (RunNoUID,RunType,CurrentNo,LastDateTime) VALUES (@RunNoUID,@RunType,@CurrentNo,@LastDateTime)"
-            myTalmeTecDB.AddParameter("RunNoUID", SqlDbType.UniqueIdentifier, System.Guid.NewGuid)
-            myTalmeTecDB.AddParameter("RunType", SqlDbType.NVarChar, RunType)
-            myTalmeTecDB.AddParameter("CurrentNo", SqlDbType.Int, intCurrentNo)
-            myTalmeTecDB.AddParameter("LastDateTime", SqlDbType.DateTime, Now)
-        Else
-            myTalmeTecDB.dbVariable.SQLString = "UPDATE aw_runningNo SET CurrentNo=@CurrentNo, LastDateTime=@LastDateTime WHERE UPPER(RTRIM(LTRIM(RunType)))=@RunType"
-            myTalmeTecDB.AddParameter("CurrentNo", SqlDbType.Int, intCurrentNo)
-            myTalmeTecDB.AddParameter("LastDateTime", SqlDbType.DateTime, Now)
-            myTalmeTecDB.AddParameter("RunType", SqlDbType.NVarChar, Trim(RunType.ToUpper))
-        End If
+            If rData.Rows.Count = 0 Then
+                myTalmeTecDB.dbVariable.SQLString = "INSERT INTO aw_runningNo (RunNoUID,RunType,CurrentNo,LastDateTime) VALUES (@RunNoUID,@RunType,@CurrentNo,@LastDateTime)"
+                myTalmeTecDB.AddParameter("RunNoUID", SqlDbType.UniqueIdentifier, System.Guid.NewGuid)
+                myTalmeTecDB.AddParameter("RunType", SqlDbType.NVarChar, RunType)
+                myTalmeTecDB.AddParameter("CurrentNo", SqlDbType.Int, intCurrentNo)
+                myTalmeTecDB.AddParameter("LastDateTime", SqlDbType.DateTime, Now)
+            Else
+                myTalmeTecDB.dbVariable.SQLString = "UPDATE aw_runningNo SET CurrentNo=@CurrentNo, LastDateTime=@LastDateTime WHERE UPPER(RTRIM(LTRIM(RunType)))=@RunType"
+                myTalmeTecDB.AddParameter("CurrentNo", SqlDbType.Int, intCurrentNo)
+                myTalmeTecDB.AddParameter("LastDateTime", SqlDbType.DateTime, Now)
+                myTalmeTecDB.AddParameter("RunType", SqlDbType.NVarChar, Trim(RunType.ToUpper))
+            End If
 
-        myTalmeTecDB.ExecuteQuery(True, "")
-        myTalmeTecDB.CloseConnection()
+            myTalmeTecDB.ExecuteQuery(True, "")
+            myTalmeTecDB.DbTransCommit()
+        Finally
+            ' Closing also rolls back a transaction that an error left open.
+            myTalmeTecDB.CloseConnection()
+        End Try
         Return intCurrentNo
     End Function
 End Class

@@ -13,6 +13,8 @@ Namespace WebComponent
             BottmRight = 3
             Center = 4
         End Enum
+        'Extensions the web server runs as code, refused by UploadAnyFile
+        Private Shared ReadOnly ServerCodeExtensions() As String = {".asp", ".aspx", ".asmx", ".ashx", ".asax", ".ascx", ".axd", ".master", ".svc", ".cshtml", ".vbhtml", ".php"}
 
         'Upload the Image
         Public Function UploadSingleImage(ByVal _PostedFile As System.Web.HttpPostedFile, _
@@ -41,9 +43,11 @@ Namespace WebComponent
             If WithResize = True Then
                 Dim ResizedBitMap As Bitmap = ChangeSize(PostedBitMap, ResizeValue, False)
                 ResizedBitMap.Save(_Directory & FileName & ".jpg", ImageEncoder, encoder_params)
+                ResizedBitMap.Dispose()
             Else
                 PostedBitMap.Save(_Directory & FileName & ".jpg", ImageEncoder, encoder_params)
             End If
+            PostedBitMap.Dispose()
             Return FileName & ".jpg"
 
         End Function
@@ -60,6 +64,9 @@ Namespace WebComponent
             Dim _file = Guid.NewGuid()
             Dim FileName As String = _file.ToString
             Dim ext As String = Path.GetExtension(_PostedFile.FileName)
+            If Array.IndexOf(ServerCodeExtensions, ext.ToLowerInvariant()) >= 0 Then
+                Throw New ApplicationException("Sorry, this file type is not allowed.")
+            End If
             'saved the file
             _PostedFile.SaveAs(_Directory & FileName & ext)
             Return FileName & ext
@@ -84,71 +91,78 @@ Namespace WebComponent
             If Not strDirectory.EndsWith(Path.DirectorySeparatorChar) Then strDirectory &= Path.DirectorySeparatorChar
 
             'Get the Original Picture and The Watermark Picture
-            Dim fs As New FileStream(strDirectory & ImageURL, FileMode.Open)
+            'The file is read into memory, so it is not held open, and the bitmap keeps its stream until both are disposed
+            Dim fs As New MemoryStream(File.ReadAllBytes(strDirectory & ImageURL))
             Dim b As Bitmap = Image.FromStream(fs)
-            fs.Close()
 
             'Height and Widht of picture
             Dim OrgImgHeight As Integer = b.Height
             Dim OrgImgWidth As Integer = b.Width
 
-            Dim bwmark As New Bitmap(strDirectory & WaterMarkImageURL)
-            Dim gr As Graphics = Graphics.FromImage(b)
-            Dim WMimgHeight As Integer = bwmark.Height
-            Dim WMimgWidth As Integer = bwmark.Width
-
+            Dim bwmark As Bitmap = Nothing
+            Dim gr As Graphics = Nothing
             Dim imgAttributes As New ImageAttributes
+            Try
+                bwmark = New Bitmap(strDirectory & WaterMarkImageURL)
+                gr = Graphics.FromImage(b)
+                Dim WMimgHeight As Integer = bwmark.Height
+                Dim WMimgWidth As Integer = bwmark.Width
 
-            Dim ImageEncoder As ImageCodecInfo = ImageCodecInfo.GetImageEncoders()(1)
-            Dim encoder_params As New EncoderParameters(1)
-            encoder_params.Param(0) = New EncoderParameter(Encoder.Quality, 100L)
+                Dim ImageEncoder As ImageCodecInfo = ImageCodecInfo.GetImageEncoders()(1)
+                Dim encoder_params As New EncoderParameters(1)
+                encoder_params.Param(0) = New EncoderParameter(Encoder.Quality, 100L)
 
-            'if The WaterMark Background is Transparent
-            If WaterMarkImageTransparentBackground = True Then
-                Dim colorTransparent As Color = bwmark.GetPixel(0, 0)
-                imgAttributes.SetColorKey(colorTransparent, colorTransparent)
-            Else
-                Dim matrix As New ColorMatrix
-                matrix.Matrix33 = WaterMarkOpasity / 100
-                imgAttributes.SetColorMatrix(matrix, ColorMatrixFlag.Default, ColorAdjustType.Bitmap)
-            End If
+                'if The WaterMark Background is Transparent
+                If WaterMarkImageTransparentBackground = True Then
+                    Dim colorTransparent As Color = bwmark.GetPixel(0, 0)
+                    imgAttributes.SetColorKey(colorTransparent, colorTransparent)
+                Else
+                    Dim matrix As New ColorMatrix
+                    matrix.Matrix33 = WaterMarkOpasity / 100
+                    imgAttributes.SetColorMatrix(matrix, ColorMatrixFlag.Default, ColorAdjustType.Bitmap)
+                End If
 
-            gr.InterpolationMode = InterpolationMode.HighQualityBicubic
-            gr.SmoothingMode = SmoothingMode.HighQuality
-            gr.PixelOffsetMode = PixelOffsetMode.HighQuality
-            gr.CompositingQuality = CompositingQuality.HighQuality
+                gr.InterpolationMode = InterpolationMode.HighQualityBicubic
+                gr.SmoothingMode = SmoothingMode.HighQuality
+                gr.PixelOffsetMode = PixelOffsetMode.HighQuality
+                gr.CompositingQuality = CompositingQuality.HighQuality
 
-            'For Placing Image
-            Dim DrawRectangle As Rectangle
-            If Position = WaterMarkPosition.TopLeft Then
-                DrawRectangle = New Rectangle(SpaceFromEdgePixel, SpaceFromEdgePixel, WMimgWidth * (PercentageOfWaterMarkImageResize / 100), WMimgHeight * (PercentageOfWaterMarkImageResize / 100))
-            ElseIf Position = WaterMarkPosition.TopRight Then
-                DrawRectangle = New Rectangle(OrgImgWidth - SpaceFromEdgePixel - WMimgWidth * (PercentageOfWaterMarkImageResize / 100), SpaceFromEdgePixel, WMimgWidth * (PercentageOfWaterMarkImageResize / 100), WMimgHeight * (PercentageOfWaterMarkImageResize / 100))
-            ElseIf Position = WaterMarkPosition.BottomLeft Then
-                DrawRectangle = New Rectangle(SpaceFromEdgePixel, OrgImgHeight - WMimgHeight * (PercentageOfWaterMarkImageResize / 100) - SpaceFromEdgePixel, WMimgWidth * (PercentageOfWaterMarkImageResize / 100), WMimgHeight * (PercentageOfWaterMarkImageResize / 100))
-            ElseIf Position = WaterMarkPosition.BottmRight Then
-                DrawRectangle = New Rectangle(OrgImgWidth - SpaceFromEdgePixel - WMimgWidth * (PercentageOfWaterMarkImageResize / 100), OrgImgHeight - WMimgHeight * (PercentageOfWaterMarkImageResize / 100) - SpaceFromEdgePixel, WMimgWidth * (PercentageOfWaterMarkImageResize / 100), WMimgHeight * (PercentageOfWaterMarkImageResize / 100))
-            ElseIf Position = WaterMarkPosition.Center Then
-                DrawRectangle = New Rectangle(OrgImgWidth / 2 - SpaceFromEdgePixel - WMimgWidth * (PercentageOfWaterMarkImageResize / 100) / 2, OrgImgHeight / 2 - SpaceFromEdgePixel - WMimgHeight * (PercentageOfWaterMarkImageResize / 100) / 2, WMimgWidth * (PercentageOfWaterMarkImageResize / 100), WMimgHeight * (PercentageOfWaterMarkImageResize / 100))
+                'For Placing Image
+                Dim DrawRectangle As Rectangle
+                If Position = WaterMarkPosition.TopLeft Then
+                    DrawRectangle = New Rectangle(SpaceFromEdgePixel, SpaceFromEdgePixel, WMimgWidth * (PercentageOfWaterMarkImageResize / 100), WMimgHeight * (PercentageOfWaterMarkImageResize / 100))
+                ElseIf Position = WaterMarkPosition.TopRight Then
+                    DrawRectangle = New Rectangle(OrgImgWidth - SpaceFromEdgePixel - WMimgWidth * (PercentageOfWaterMarkImageResize / 100), SpaceFromEdgePixel, WMimgWidth * (PercentageOfWaterMarkImageResize / 100), WMimgHeight * (PercentageOfWaterMarkImageResize / 100))
+                ElseIf Position = WaterMarkPosition.BottomLeft Then
+                    DrawRectangle = New Rectangle(SpaceFromEdgePixel, OrgImgHeight - WMimgHeight * (PercentageOfWaterMarkImageResize / 100) - SpaceFromEdgePixel, WMimgWidth * (PercentageOfWaterMarkImageResize / 100), WMimgHeight * (PercentageOfWaterMarkImageResize / 100))
+                ElseIf Position = WaterMarkPosition.BottmRight Then
+                    DrawRectangle = New Rectangle(OrgImgWidth - SpaceFromEdgePixel - WMimgWidth * (PercentageOfWaterMarkImageResize / 100), OrgImgHeight - WMimgHeight * (PercentageOfWaterMarkImageResize / 100) - SpaceFromEdgePixel, WMimgWidth * (PercentageOfWaterMarkImageResize / 100), WMimgHeight * (PercentageOfWaterMarkImageResize / 100))
+                ElseIf Position = WaterMarkPosition.Center Then
+                    DrawRectangle = New Rectangle(OrgImgWidth / 2 - SpaceFromEdgePixel - WMimgWidth * (PercentageOfWaterMarkImageResize / 100) / 2, OrgImgHeight / 2 - SpaceFromEdgePixel - WMimgHeight * (PercentageOfWaterMarkImageResize / 100) / 2, WMimgWidth * (PercentageOfWaterMarkImageResize / 100), WMimgHeight * (PercentageOfWaterMarkImageResize / 100))
 
-            End If
+                End If
 
-            'Draw the WaterMark Image to the original Picture
-            gr.DrawImage(bwmark, DrawRectangle, 0, 0, WMimgWidth, WMimgHeight, GraphicsUnit.Pixel, imgAttributes)
+                'Draw the WaterMark Image to the original Picture
+                gr.DrawImage(bwmark, DrawRectangle, 0, 0, WMimgWidth, WMimgHeight, GraphicsUnit.Pixel, imgAttributes)
 
-            File.Delete(strDirectory & ImageURL)
-            b.Save(strDirectory & ImageURL, ImageEncoder, encoder_params)
-
-            bwmark.Dispose()
-            b.Dispose()
+                'Saved beside the original first, so a failed save leaves the original in place
+                b.Save(strDirectory & ImageURL & ".tmp", ImageEncoder, encoder_params)
+                File.Delete(strDirectory & ImageURL)
+                File.Move(strDirectory & ImageURL & ".tmp", strDirectory & ImageURL)
+            Finally
+                If gr IsNot Nothing Then gr.Dispose()
+                imgAttributes.Dispose()
+                If bwmark IsNot Nothing Then bwmark.Dispose()
+                b.Dispose()
+                fs.Close()
+            End Try
         End Sub
         Public Sub AddTextWatermark(ByVal ImageURL As String, ByVal WatermarkText As String, ByVal WaterMarkFontSytle As FontStyle, ByVal FontSize As Integer, ByVal FontColor As Color, ByVal SpaceFromEdgePixel As Integer, ByVal Position As WaterMarkPosition, ByVal WaterMarkOpasity As Integer)
             'Get Full Directory
             Dim strDirectory = Server.MapPath("~/")
             If Not strDirectory.EndsWith(Path.DirectorySeparatorChar) Then strDirectory &= Path.DirectorySeparatorChar
-            Dim fs As New FileStream(strDirectory & ImageURL, FileMode.Open)
+            Dim fs As New MemoryStream(File.ReadAllBytes(strDirectory & ImageURL))
             Dim Image As Bitmap = Bitmap.FromStream(fs)
-            fs.Close()
 
             Dim Font As New Font("Arial", FontSize, WaterMarkFontSytle, GraphicsUnit.Pixel)
             Dim WaterMarkTextColor As Color = Color.FromArgb(WaterMarkOpasity, FontColor)
@@ -172,14 +186,21 @@ Namespace WebComponent
                 DrawRectangle = New Point(Image.Width / 2 - SpaceFromEdgePixel - FontSize * WatermarkText.Length / 2, Image.Height / 2 - SpaceFromEdgePixel - FontSize / 2)
 
             End If
-            Dim GR As Graphics = Graphics.FromImage(Image)
-            GR.DrawString(WatermarkText, Font, SolidTextBrush, DrawRectangle)
-
-
-            IO.File.Delete(strDirectory & ImageURL)
-            Image.Save(strDirectory & ImageURL, ImageEncoder, encoder_params)
-            Image.Dispose()
-            GR.Dispose()
+            Dim GR As Graphics = Nothing
+            Try
+                GR = Graphics.FromImage(Image)
+                GR.DrawString(WatermarkText, Font, SolidTextBrush, DrawRectangle)
+                'Saved beside the original first, so a failed save leaves the original in place
+                Image.Save(strDirectory & ImageURL & ".tmp", ImageEncoder, encoder_params)
+                IO.File.Delete(strDirectory & ImageURL)
+                IO.File.Move(strDirectory & ImageURL & ".tmp", strDirectory & ImageURL)
+            Finally
+                Image.Dispose()
+                If GR IsNot Nothing Then GR.Dispose()
+                Font.Dispose()
+                SolidTextBrush.Dispose()
+                fs.Close()
+            End Try
         End Sub
         'Private Method
         Private Shared Function BitmapTypeCheck(ByVal PostedFile As System.Web.HttpPostedFile) As Bitmap
