@@ -231,8 +231,7 @@ Namespace Database
                         End If
 
                     End If
-                    Dim i As Integer = dbVariable.ObjCmd.ExecuteNonQuery()
-                    Return i
+                    Return dbVariable.ObjCmd.ExecuteNonQuery()
                 Else
                     If dbVariable.objTrans Is Nothing Then
                         If Not StrSQL = "" Then
@@ -272,8 +271,7 @@ Namespace Database
                         End If
                     End If
                     ' The connection is left open here so a pending transaction can continue.
-                    Dim i As Integer = dbVariable.ObjCmd.ExecuteNonQuery()
-                    Return i
+                    Return dbVariable.ObjCmd.ExecuteNonQuery()
                 End If
 
             Catch ex As Exception

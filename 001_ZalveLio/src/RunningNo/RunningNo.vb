@@ -42,7 +42,7 @@ Public Class RunningNo
             myTalmeTecDB.AddParameter("RunType", SqlDbType.NVarChar, Trim(RunType).ToUpper)
             myTalmeTecDB.FillData(rData, "RunningNo", Database.Database.SQLCommandType.NormalString, Nothing)
             ' A NULL CurrentNo becomes an empty string, and converting that to Integer throws.
-            intCurrentNo = CType(If(rData.Rows.Count = 0, 0, CType(rData.Rows(0).Item(0).ToString, Integer)), Integer)
+            intCurrentNo = If(rData.Rows.Count = 0, 0, CType(rData.Rows(0).Item(0).ToString, Integer))
             ' Stored 41 with IncreaseBy 5 writes and returns 46.
             intCurrentNo += IncreaseBy
 
@@ -74,7 +74,7 @@ Public Class RunningNo
             DatabaseObject.dbVariable.SQLString = "SELECT CurrentNo FROM aw_runningNo WITH (UPDLOCK, HOLDLOCK) WHERE UPPER(RTRIM(LTRIM(RunType)))=@RunType"
             DatabaseObject.AddParameter("RunType", SqlDbType.NVarChar, Trim(RunType).ToUpper)
             DatabaseObject.FillData(rData, "RunningNo", Database.Database.SQLCommandType.NormalString, Nothing)
-            intCurrentNo = CType(If(rData.Rows.Count = 0, 0, CType(rData.Rows(0).Item(0).ToString, Integer)), Integer)
+            intCurrentNo = If(rData.Rows.Count = 0, 0, CType(rData.Rows(0).Item(0).ToString, Integer))
             intCurrentNo += IncreaseBy
 
             DatabaseObject.dbVariable.SQLString = "UPDATE aw_runningNo SET CurrentNo = @CurrentNo WHERE UPPER(RTRIM(LTRIM(RunType)))=@RunType"
