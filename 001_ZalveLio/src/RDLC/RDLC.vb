@@ -63,7 +63,7 @@ Public Class RDLC
         Dim warnings As Warning()
 
         Dim bytePdfRep As Byte()
-        Dim bytesvardesc As Byte()
+        Dim byteExcelRep As Byte()
         Dim myResultImage As Byte()
         Try
             mimeType = String.Empty
@@ -81,10 +81,10 @@ Public Class RDLC
                     HttpResponseValue.Response.BinaryWrite(bytePdfRep)
                     HttpResponseValue.Response.Flush()
                 Case ExportTypeFormat.Excel
-                    bytesvardesc = RDLCToManip.Render("Excel", Nothing, mimeType, encoding, extension, streamids, warnings)
+                    byteExcelRep = RDLCToManip.Render("Excel", Nothing, mimeType, encoding, extension, streamids, warnings)
                     HttpResponseValue.Response.ContentType = mimeType
                     HttpResponseValue.Response.AddHeader("content-disposition", "attachment;filename=" & strReportName & "." & extension)
-                    HttpResponseValue.Response.BinaryWrite(bytesvardesc)
+                    HttpResponseValue.Response.BinaryWrite(byteExcelRep)
                     HttpResponseValue.Response.Flush()
                 Case ExportTypeFormat.Image
                     ' The renderer is named Image; its device info picks JPEG over its default, TIFF.
