@@ -31,15 +31,13 @@ Namespace WebComponent
             'check if the directory exist
             If Not Directory.Exists(_Directory) Then Directory.CreateDirectory(_Directory)
             'Set the FileName Automatically by guid
-            Dim _file = Guid.NewGuid()
-            Dim FileName As String = _file.ToString
+            Dim FileName As String = Guid.NewGuid().ToString
 
             'save the Image
             'save as jpeg
             Dim ImageEncoder As ImageCodecInfo = GetEncoderInfo(ImageFormat.Jpeg)
-            Dim image_params As EncoderParameter = New System.Drawing.Imaging.EncoderParameter(System.Drawing.Imaging.Encoder.Quality, 100L)
             Dim encoder_params As New EncoderParameters(1)
-            encoder_params.Param(0) = image_params
+            encoder_params.Param(0) = New EncoderParameter(Encoder.Quality, 100L)
             If WithResize = True Then
                 Dim ResizedBitMap As Bitmap = ChangeSize(PostedBitMap, ResizeValue, False)
                 ResizedBitMap.Save(_Directory & FileName & ".jpg", ImageEncoder, encoder_params)
@@ -61,8 +59,7 @@ Namespace WebComponent
             'check if the directory exist
             If Not Directory.Exists(_Directory) Then Directory.CreateDirectory(_Directory)
             'Set the FileName Automatically by guid
-            Dim _file = Guid.NewGuid()
-            Dim FileName As String = _file.ToString
+            Dim FileName As String = Guid.NewGuid().ToString
             Dim ext As String = Path.GetExtension(_PostedFile.FileName)
             If Array.IndexOf(ServerCodeExtensions, ext.ToLowerInvariant()) >= 0 Then
                 Throw New ApplicationException("Sorry, this file type is not allowed.")
@@ -108,7 +105,7 @@ Namespace WebComponent
                 Dim WMimgHeight As Integer = bwmark.Height
                 Dim WMimgWidth As Integer = bwmark.Width
 
-                Dim ImageEncoder As ImageCodecInfo = ImageCodecInfo.GetImageEncoders()(1)
+                Dim ImageEncoder As ImageCodecInfo = GetEncoderInfo(ImageFormat.Jpeg)
                 Dim encoder_params As New EncoderParameters(1)
                 encoder_params.Param(0) = New EncoderParameter(Encoder.Quality, 100L)
 
@@ -169,27 +166,27 @@ Namespace WebComponent
             Dim SolidTextBrush As Brush = New SolidBrush(WaterMarkTextColor)
 
             'For Placing Text
-            Dim DrawRectangle As New Point
-            Dim ImageEncoder As ImageCodecInfo = ImageCodecInfo.GetImageEncoders()(1)
+            Dim DrawPoint As New Point
+            Dim ImageEncoder As ImageCodecInfo = GetEncoderInfo(ImageFormat.Jpeg)
             Dim encoder_params As New EncoderParameters(1)
             encoder_params.Param(0) = New EncoderParameter(Encoder.Quality, 100L)
             If Position = WaterMarkPosition.TopLeft Then
-                DrawRectangle = New Point(SpaceFromEdgePixel, SpaceFromEdgePixel)
+                DrawPoint = New Point(SpaceFromEdgePixel, SpaceFromEdgePixel)
             ElseIf Position = WaterMarkPosition.TopRight Then
                 'WatermarkText.Length * FontSize =Text Witdh
-                DrawRectangle = New Point(Image.Width - SpaceFromEdgePixel - FontSize * WatermarkText.Length, SpaceFromEdgePixel)
+                DrawPoint = New Point(Image.Width - SpaceFromEdgePixel - FontSize * WatermarkText.Length, SpaceFromEdgePixel)
             ElseIf Position = WaterMarkPosition.BottomLeft Then
-                DrawRectangle = New Point(SpaceFromEdgePixel, Image.Height - FontSize - SpaceFromEdgePixel)
+                DrawPoint = New Point(SpaceFromEdgePixel, Image.Height - FontSize - SpaceFromEdgePixel)
             ElseIf Position = WaterMarkPosition.BottmRight Then
-                DrawRectangle = New Point(Image.Width - SpaceFromEdgePixel - FontSize * WatermarkText.Length, Image.Height - FontSize - SpaceFromEdgePixel)
+                DrawPoint = New Point(Image.Width - SpaceFromEdgePixel - FontSize * WatermarkText.Length, Image.Height - FontSize - SpaceFromEdgePixel)
             ElseIf Position = WaterMarkPosition.Center Then
-                DrawRectangle = New Point(Image.Width / 2 - SpaceFromEdgePixel - FontSize * WatermarkText.Length / 2, Image.Height / 2 - SpaceFromEdgePixel - FontSize / 2)
+                DrawPoint = New Point(Image.Width / 2 - SpaceFromEdgePixel - FontSize * WatermarkText.Length / 2, Image.Height / 2 - SpaceFromEdgePixel - FontSize / 2)
 
             End If
             Dim GR As Graphics = Nothing
             Try
                 GR = Graphics.FromImage(Image)
-                GR.DrawString(WatermarkText, Font, SolidTextBrush, DrawRectangle)
+                GR.DrawString(WatermarkText, Font, SolidTextBrush, DrawPoint)
                 'Saved beside the original first, so a failed save leaves the original in place
                 Image.Save(strDirectory & ImageURL & ".tmp", ImageEncoder, encoder_params)
                 IO.File.Delete(strDirectory & ImageURL)
